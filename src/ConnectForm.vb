@@ -60,11 +60,11 @@ Public Class ConnectForm
         End Try
         If (Not isDebug) Then
             If (DomainType = AppType.Private) Then
-                If (CurrentConfig("apiUri") Is Nothing) Then
+                If (Not CurrentConfig.ContainsKey("apiUri") OrElse CurrentConfig("apiUri") Is Nothing) Then
                     MsgBox("请设置服务器地址")
                     Exit Sub
                 Else
-                    renverel.apiUri = CurrentConfig("apiUri")
+                    renverel.apiUri = CurrentConfig("apiUri").ToString()
                 End If
             Else
                 OpenDS.apiUri = "https://open.platform.example/api"

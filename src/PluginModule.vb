@@ -84,7 +84,7 @@ Module PluginModule
     Public Sub SaveAppConfig()
         ' For example, domain "d1" and user "u1" give the key "renverel_d1_u1". Saving also makes
         ' this entry current.
-        Dim key = "renverel_" + CurrentConfig("domain") + "_" + CurrentConfig("username")
+        Dim key = "renverel_" & CurrentConfig("domain") & "_" & CurrentConfig("username")
         ConfigMap(key) = CurrentConfig
         ConfigMap("currentKey") = key
         ConfigHelper.SaveConfig(ConfigMap)

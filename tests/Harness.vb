@@ -34,22 +34,31 @@ Public Module Ui
     Public Function Drive(action As Action, ParamArray steps() As Object) As List(Of String)
         Dim texts As New List(Of String)
         Dim queue As New Queue(Of Object)(steps)
+        Dim answered As New HashSet(Of Form)
+        Dim pending = False
         Dim started = Now
         Run(Sub()
                 Dim timer As New Timer With {.Interval = 100}
+                ' A tick doesn't come again while one runs, so a step that opens a dialog is posted.
                 AddHandler timer.Tick, Sub()
                                            Dim top = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Visible AndAlso f IsNot pump AndAlso Not TypeOf f Is ExcelWindow)
-                                           If top Is Nothing Then Return
+                                           If top Is Nothing OrElse pending OrElse answered.Contains(top) Then Return
                                            Dim isMessage = top.GetType().Name = "MessageBoxForm"
                                            If (Now - started).TotalSeconds > 20 Then
                                                texts.Add("unexpected " + top.Text)
                                                top.Close()
                                            ElseIf queue.Count > 0 AndAlso isMessage AndAlso TypeOf queue.Peek() Is String Then
                                                texts.Add(top.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(top))
+                                               answered.Add(top)
                                                top.DialogResult = If(queue.Dequeue() = "Cancel", DialogResult.Cancel, DialogResult.OK)
                                            ElseIf queue.Count > 0 AndAlso Not isMessage AndAlso TypeOf queue.Peek() Is [Delegate] AndAlso
                                                    queue.Peek().GetType().GetMethod("Invoke").GetParameters()(0).ParameterType.IsInstanceOfType(top) Then
-                                               queue.Dequeue().DynamicInvoke(top)
+                                               Dim [step] = queue.Dequeue()
+                                               pending = True
+                                               pump.BeginInvoke(Sub()
+                                                                    pending = False
+                                                                    [step].DynamicInvoke(top)
+                                                                End Sub)
                                            End If
                                        End Sub
                 timer.Start()

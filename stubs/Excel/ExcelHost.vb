@@ -57,7 +57,13 @@ Public Class ExcelWindow
                                                  item.PerformClick()
                                                  ShowSheet()
                                              End Sub
-                    AddHandler item.Changed, Sub() If IsHandleCreated Then BeginInvoke(Sub() ShowButton(item))
+                    AddHandler item.Changed, Sub()
+                                                  If Not InvokeRequired Then
+                                                      ShowButton(item)
+                                                  ElseIf IsHandleCreated Then
+                                                      BeginInvoke(Sub() ShowButton(item))
+                                                  End If
+                                              End Sub
                     Buttons(item) = button
                     ShowButton(item)
                     bar.Controls.Add(button)

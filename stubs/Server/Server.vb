@@ -63,8 +63,13 @@ Public Class Server
     End Function
 
     Private Shared Sub Reply(context As HttpListenerContext, json As JObject)
-        Dim bytes = Encoding.UTF8.GetBytes(json.ToString())
-        context.Response.ContentType = "application/json; charset=utf-8"
+        Send(context, Encoding.UTF8.GetBytes(json.ToString()), "application/json; charset=utf-8")
+    End Sub
+
+    ''' <summary>The length is set, since an HTTP/1.0 client otherwise waits for the connection to close.</summary>
+    Private Shared Sub Send(context As HttpListenerContext, bytes As Byte(), contentType As String)
+        context.Response.ContentType = contentType
+        context.Response.ContentLength64 = bytes.Length
         context.Response.OutputStream.Write(bytes, 0, bytes.Length)
         context.Response.Close()
     End Sub
@@ -85,10 +90,7 @@ Public Class Server
         Dim body = New BinaryReader(context.Request.InputStream).ReadBytes(CInt(Math.Max(0, context.Request.ContentLength64)))
         Dim api = context.Request.Url.AbsolutePath
         If api = "/api/register/pic" Then
-            Dim png = Picture(context.Request.QueryString("session_id"))
-            context.Response.ContentType = "image/png"
-            context.Response.OutputStream.Write(png, 0, png.Length)
-            context.Response.Close()
+            Send(context, Picture(context.Request.QueryString("session_id")), "image/png")
             Return
         End If
         Dim form = If(api = "/api/excel/upload", Nothing, ReadForm(context, body))
