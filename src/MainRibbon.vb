@@ -138,7 +138,7 @@ Partial Public Class MainRibbon
         Next
         For row As Integer = 1 To rows
             For col As Integer = 0 To cols
-                data(row, col) = result("result")("data")(row - 1)(col).ToString()
+                data(row, col) = result("result")("data")(row - 1)(validIndexList(col)).ToString()
             Next
         Next
         ' The old used range is cleared first so cells from an earlier, larger table don't remain.

@@ -54,7 +54,12 @@ Public Class ExcelWindow
                 For Each item In group.Items
                     Dim button As New Button With {.Size = New Size(90, 70), .TextImageRelation = TextImageRelation.ImageAboveText}
                     AddHandler button.Click, Sub()
-                                                 item.PerformClick()
+                                                 ' Like Excel, an error in the add-in's handler is logged and Excel goes on.
+                                                 Try
+                                                     item.PerformClick()
+                                                 Catch ex As Exception
+                                                     Console.Error.WriteLine(ex)
+                                                 End Try
                                                  ShowSheet()
                                              End Sub
                     AddHandler item.Changed, Sub()
