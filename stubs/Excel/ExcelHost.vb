@@ -31,6 +31,7 @@ Public Module ExcelHost
             book.Save()
         End If
         Dim app As New Microsoft.Office.Interop.Excel.Application With {.ActiveWorkbook = book}
+        AddHandler Application.ThreadException, Sub(sender, e) Console.Error.WriteLine(e.Exception)
         Application.Run(New ExcelWindow(app, LoadAddIn(app)))
     End Sub
 End Module
