@@ -15,6 +15,9 @@ case "$1" in
     mono "$here/stubs/Server/bin/Debug/net48/DataServer.exe" "$port" &
     trap 'kill $!' EXIT
     # The add-in's own override file names the servers; under Mono it is read from the working folder.
-    printf 'http://127.0.0.1:%s,http://127.0.0.1:%s/api' "$port" "$port" > 'C:\excel_plugin.txt'
+    # A Private build (--domain-type 3) goes without it, to the address saved in its settings.
+    rm -f 'C:\excel_plugin.txt'
+    args="$*"
+    [ "$args" != "${args#--domain-type 3}" ] || printf 'http://127.0.0.1:%s,http://127.0.0.1:%s/api' "$port" "$port" > 'C:\excel_plugin.txt'
     mono "$here/stubs/Excel/bin/Debug/net48/ExcelStandIn.exe" "$@" ;;
 esac
