@@ -2,7 +2,7 @@
 Public Class ConnectTests
 
     Private Shared Function Shown(excel As Excel) As String()
-        Return excel.Window.Buttons.Values.Take(3).Select(Function(b) b.Text + If(b.Enabled, "", " off")).ToArray()
+        Return excel.Shown().Take(3).ToArray()
     End Function
 
     <Fact>

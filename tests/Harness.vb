@@ -109,6 +109,11 @@ Public Class Excel
         Return used.Rows().Select(Function(r) r.Cells().Select(Function(c) c.GetFormattedString()).ToArray()).ToArray()
     End Function
 
+    ''' <summary>The ribbon buttons on screen: their text, and " off" where disabled.</summary>
+    Public Function Shown() As String()
+        Return Window.Buttons.Values.Select(Function(b) b.Text + If(b.Enabled, "", " off")).ToArray()
+    End Function
+
     ''' <summary>Clicks the ribbon button on screen, answering the dialogs with steps.</summary>
     Public Function Click(button As Microsoft.Office.Tools.Ribbon.RibbonButton, ParamArray steps() As Object) As List(Of String)
         Return Drive(Sub() Window.Buttons(button).PerformClick(), steps)

@@ -4,14 +4,13 @@ Public Class RibbonTests
     <Fact>
     Public Sub LoadShowsTheTabAndTheSettingsOnlyInPrivateBuilds()
         Using excel As New Excel()
-            Dim shown = excel.Window.Buttons.Values.Select(Function(b) b.Text + If(b.Enabled, "", " off")).ToArray()
-            Assert.Equal({"连接BDP", "下载数据 off", "上传数据 off", "帮助中心", "关于"}, shown)
+            Assert.Equal({"连接BDP", "下载数据 off", "上传数据 off", "帮助中心", "关于"}, excel.Shown())
             Assert.Equal("RENVEREL", excel.Ribbon.Tabs(0).Label)
         End Using
         PluginModule.DomainType = AppType.Private
         Try
             Using excel As New Excel()
-                Assert.Contains("设置", excel.Window.Buttons.Values.Select(Function(b) b.Text))
+                Assert.Contains("设置", excel.Shown())
             End Using
         Finally
             PluginModule.DomainType = 2

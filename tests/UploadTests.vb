@@ -1,13 +1,6 @@
 <Collection("ui")>
 Public Class UploadTests
 
-    Private Shared Function ChooseTable(name As String) As Action(Of MapTableForm)
-        Return Sub(f As MapTableForm)
-                   f.MenuTreeView.SelectedNode = f.MenuTreeView.Nodes(0).Nodes.Cast(Of TreeNode).First(Function(n) n.Text = name)
-                   f.SureButton.PerformClick()
-               End Sub
-    End Function
-
     Private Shared Function Download(excel As Excel) As String()()
         excel.Sheet.UsedRange.ClearContents()
         Assert.Empty(excel.Click(excel.Ribbon.DownloadButton))
@@ -61,7 +54,11 @@ Public Class UploadTests
             Assert.Empty(PluginModule.SheetMap)
 
             excel.Sheet.Range("A1", "B2").Value = {{"产品", "销量"}, {"茶叶", "1"}}
-            texts = excel.Click(excel.Ribbon.UploadButton, "OK", ChooseTable("销售明细"), "OK")
+            texts = excel.Click(excel.Ribbon.UploadButton, "OK",
+                Sub(f As MapTableForm)
+                    f.MenuTreeView.SelectedNode = f.MenuTreeView.Nodes(0).Nodes(0)
+                    f.SureButton.PerformClick()
+                End Sub, "OK")
             Assert.Equal("替换失败，请检查删除的字段是否有依赖", texts(1))
 
             excel.Sheet.Range("A1", "D2").Value = {{"编号", "地区", "产品", "销量"}, {"9", "西北", "茶叶", "1"}}
