@@ -27,8 +27,8 @@ Public Class MapTableForm
             If node.ImageIndex = 0 And SureButton.Text = "新建工作表" Then
                 Dim addform As New AddTableForm
                 ' The suggested name is the workbook name without its last extension, so
-                ' "Sales.2024.xlsx" becomes "Sales.2024".
-                addform.TextBox1.Text = Globals.ThisAddIn.Application.ActiveWorkbook.Name.Substring(0, Globals.ThisAddIn.Application.ActiveWorkbook.Name.LastIndexOf("."))
+                ' "Sales.2024.xlsx" becomes "Sales.2024" and a name with no dot stays whole.
+                addform.TextBox1.Text = IO.Path.GetFileNameWithoutExtension(Globals.ThisAddIn.Application.ActiveWorkbook.Name)
                 addform.ShowDialog()
                 ' A TbName of Nothing means the dialog was cancelled, so this form stays open for
                 ' another choice.
@@ -103,9 +103,10 @@ Public Class MapTableForm
         Else
             dgViewFiles.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         End If
-        ' This needs at least two columns, and the first two stay in view while scrolling
-        ' sideways.
-        dgViewFiles.Columns(1).Frozen = True
+        ' With at least two columns, the first two stay in view while scrolling sideways.
+        If dgViewFiles.Columns.Count > 1 Then
+            dgViewFiles.Columns(1).Frozen = True
+        End If
     End Sub
 
 

@@ -39,8 +39,12 @@ Public Class DownloadTests
                     f.MenuTreeView.SelectedNode = f.MenuTreeView.Nodes(0).Nodes(1)
                     f.SureButton.PerformClick()
                 End Sub, "OK",
-                Sub(f As MapTableForm) f.CannelButton.PerformClick())
-            Assert.Equal("根目录(销售明细,人事(2024,员工名单))", tree)
+                Sub(f As MapTableForm)
+                    f.MenuTreeView.SelectedNode = f.MenuTreeView.Nodes(0).Nodes(1).Nodes(0).Nodes(0)
+                    tree += ";" + f.DataGridView1.Columns(0).HeaderText + "=" + f.DataGridView1.Rows(0).Cells(0).Value
+                    f.CannelButton.PerformClick()
+                End Sub)
+            Assert.Equal("根目录(销售明细,人事(2024(备注),员工名单));内容=年会", tree)
             Assert.Equal({"请选择文件夹和工作表", "请选择工作表"}, texts)
             Assert.Empty(excel.Cells())
             Assert.Empty(PluginModule.SheetMap)
