@@ -55,7 +55,7 @@ Public Class RENVERELHelper
             {"domain", domain},
             {"username", username},
             {"password", password},
-            {"source", "3"}
+            {"source", source}
         }
 
         ' session_id and verify_code_pic are sent only when a session id is given, so that the
@@ -176,9 +176,9 @@ Public Class RENVERELHelper
 
     '======================================================================================================
     Public Function ExcelCreate2(ByVal filePath As String, ByVal tbName As String, ByVal folderId As String, ByVal sheetName As String) As Dictionary(Of String, Object)
-        ' Returns status 0 with the create result, or a failing stage: 1 upload, 2 preview or
-        ' sheet error, 3 parse submit, 4 three failed status queries, 5 parse task failed, 6
-        ' create call failed, 7 create task failed.
+        ' Returns status 0 with the create result, or a failing stage: 1 upload, 2 preview,
+        ' sheet missing or sheet error, 3 parse submit, 4 three failed status queries, 5 parse task
+        ' failed or still running, 6 create call failed, 7 create task failed or still running.
         Dim json As JObject
 
         '上传excel到BDP
@@ -213,6 +213,12 @@ Public Class RENVERELHelper
                 Exit For
             End If
         Next
+        If sheetJson Is Nothing Then
+            Return New Dictionary(Of String, Object) From {
+                    {"status", 2},
+                    {"reason", "预览失败：获取不到符合的sheet"}
+                }
+        End If
         If sheetJson("errmsg") IsNot Nothing Then
             Return New Dictionary(Of String, Object) From {
                     {"status", 2},
@@ -243,8 +249,9 @@ Public Class RENVERELHelper
         Dim errcount As Integer = 0
         ' Polls at most 600 times with 500 ms sleeps, which is about 300 seconds of waiting plus
         ' request time. Task status 3 keeps the loop going, and any other value ends it; 2 is then
-        ' treated as failure. Failed queries add up over the whole loop and do not have to come in
-        ' a row, and the third one returns 4.
+        ' treated as failure, and a task still running after the last poll as a timeout. Failed
+        ' queries add up over the whole loop and do not have to come in a row, and the third one
+        ' returns 4.
         For i As Integer = 1 To 600
             json = TaskStatus(taskId)
             If Int(json("status")) <> 0 Then
@@ -256,11 +263,17 @@ Public Class RENVERELHelper
                     }
                 End If
             End If
-            If Int(json("result")("status")) <> 3 Then
+            If Int(json("status")) = 0 AndAlso Int(json("result")("status")) <> 3 Then
                 Exit For
             End If
             Thread.Sleep(500)
         Next i
+        If Int(json("status")) <> 0 OrElse Int(json("result")("status")) = 3 Then
+            Return New Dictionary(Of String, Object) From {
+                {"status", 5},
+                {"reason", "解析失败：任务超时"}
+            }
+        End If
 
         '如果最终任务失败，则直接退出
         If Int(json("result")("status")) = 2 Then
@@ -301,11 +314,17 @@ Public Class RENVERELHelper
                     }
                 End If
             End If
-            If Int(json("result")("status")) <> 3 Then
+            If Int(json("status")) = 0 AndAlso Int(json("result")("status")) <> 3 Then
                 Exit For
             End If
             Thread.Sleep(500)
         Next i
+        If Int(json("status")) <> 0 OrElse Int(json("result")("status")) = 3 Then
+            Return New Dictionary(Of String, Object) From {
+                {"status", 7},
+                {"reason", "建表失败：任务超时"}
+            }
+        End If
         If Int(json("result")("status")) = 2 Then
             Return New Dictionary(Of String, Object) From {
                 {"status", 7},
@@ -322,9 +341,10 @@ Public Class RENVERELHelper
 
 
     ''' <summary>
-    ''' Returns status 0 with no result, or a failing stage: 1 upload, 2 preview, 3 parse submit, 4
-    ''' three failed status queries, 5 parse task failed or sheet missing or sheet error, 6 schema
-    ''' query failed, 7 dependency block, title clash or replace call failed.
+    ''' Returns status 0 with no result, or a failing stage: 1 upload, 2 preview or sheet missing
+    ''' from it, 3 parse submit, 4 three failed status queries, 5 parse task failed or still running
+    ''' or sheet missing or sheet error, 6 schema query failed, 7 dependency block, title clash or
+    ''' replace call failed.
     ''' </summary>
     Function ExcelReplace2(ByVal filePath As String, ByVal tbId As String, ByVal sheetName As String) As Dictionary(Of String, Object)
         Dim json As JObject
@@ -360,6 +380,12 @@ Public Class RENVERELHelper
                 Exit For
             End If
         Next
+        If sheetJson Is Nothing Then
+            Return New Dictionary(Of String, Object) From {
+                    {"status", 2},
+                    {"reason", "预览失败：获取不到符合的sheet"}
+                }
+        End If
         For Each colJson In sheetJson("schema")
             schemaInfo.Add(New Dictionary(Of String, Integer) From {{"type", Int(colJson("type"))}})
         Next
@@ -390,11 +416,17 @@ Public Class RENVERELHelper
                     }
                 End If
             End If
-            If Int(json("result")("status")) <> 3 Then
+            If Int(json("status")) = 0 AndAlso Int(json("result")("status")) <> 3 Then
                 Exit For
             End If
             Thread.Sleep(500)
         Next i
+        If Int(json("status")) <> 0 OrElse Int(json("result")("status")) = 3 Then
+            Return New Dictionary(Of String, Object) From {
+                {"status", 5},
+                {"reason", "解析失败：任务超时"}
+            }
+        End If
         '如果任务中止则失败退出
         If Int(json("result")("status")) = 2 Then
             Return New Dictionary(Of String, Object) From {
@@ -411,6 +443,7 @@ Public Class RENVERELHelper
         ' Overwrites sheetJson with this sheet's entry from the parse task's "info". From here on,
         ' column names come from the parse result, not the preview.
         Dim result = json("result") 'excel解析结果
+        sheetJson = Nothing
         '筛选本sheet的excel解析结果
         For Each info In result("info")
             If info("name") = sheetName Then
