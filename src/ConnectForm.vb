@@ -53,9 +53,9 @@ Public Class ConnectForm
             If options(0) <> "" And options.Length = 2 And options(0).IndexOf("http") >= 0 Then
                 renverel.apiUri = options(0)
                 OpenDS.apiUri = options(1)
+                isDebug = True
             End If
             SR.Close()
-            isDebug = True
         Catch ex As Exception
         End Try
         If (Not isDebug) Then
@@ -79,6 +79,7 @@ Public Class ConnectForm
                         renverel.apiUri = "https://e.platform.example"
                     Else
                         MsgBox("服务器接口已经变更，请更新插件")
+                        Exit Sub
                     End If
                 End If
             End If
@@ -124,7 +125,7 @@ Public Class ConnectForm
         Try
             Me.sessionId = renverel.GenSessionId()
             Dim s = renverel.RegisterPic(Me.sessionId).GetResponseStream()
-            Me.VerifyPictureBox.Image = Image.FromStream(s)
+            Me.VerifyPictureBox.Image = New Bitmap(Image.FromStream(s))
             If (Me.VerifyPictureBox.Visible = False) Then
                 Me.VerifyPictureBox.Visible = True
                 Me.VerifyTextBox.Visible = True

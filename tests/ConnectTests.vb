@@ -124,6 +124,9 @@ Public Class ConnectTests
                         Assert.Equal({"http://127.0.0.1", "8097"}, {settings().ServerTextBox.Text, settings().ServerPortTextBox.Text})
                         settings().Close()
                     End Sub)
+                ' An override file that doesn't hold two addresses leaves the saved one in charge.
+                IO.File.WriteAllText("C:\excel_plugin.txt", Address)
+                PluginModule.renverel.apiUri = "http://127.0.0.1:1"
                 Assert.Empty(excel.Click(excel.Ribbon.ConnectButton, login))
                 Assert.Equal("断开连接", Shown(excel)(0))
                 excel.Click(excel.Ribbon.Button1)
@@ -135,6 +138,7 @@ Public Class ConnectTests
                 Assert.Equal("http://127.0.0.1:8098", PluginModule.renverel.apiUri)
             Finally
                 PluginModule.DomainType = 2
+                IO.File.Delete("C:\excel_plugin.txt")
                 IO.File.Move("excel_plugin.away", "C:\excel_plugin.txt")
             End Try
         End Using
