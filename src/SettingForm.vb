@@ -50,6 +50,7 @@ Public Class SettingForm
         For Each kv In tempConfig
             CurrentConfig(kv.Key) = kv.Value
         Next
+        If tempConfig.ContainsKey("apiUri") Then renverel.apiUri = tempConfig("apiUri")
         SaveAppConfig()
 
     End Sub
@@ -104,11 +105,12 @@ Public Class SettingForm
 
                 If server <> "" Then
 
-                    ' Only a changed address is staged; the live value changes now, before it is
-                    ' saved.
+                    ' Only a changed address is staged, and it goes live when it is saved; an address
+                    ' set back to the saved one drops the staged value.
                     If server <> CurrentConfig("apiUri") Then
                         tempConfig("apiUri") = server
-                        renverel.apiUri = server
+                    Else
+                        tempConfig.Remove("apiUri")
                     End If
 
                 Else
