@@ -35,6 +35,11 @@ Public Class HttpHelper
             request.CookieContainer = cookieContainer
         End If
         If Not (body Is Nothing) Then
+            ' Headers can't change once the request stream is open.
+            If Not (contentEncoding Is Nothing) Then
+                request.Headers.Add(HttpRequestHeader.ContentEncoding, contentEncoding)
+                request.Headers.Add(HttpRequestHeader.AcceptEncoding, "gzip, deflate")
+            End If
             Dim requestStream As Stream = request.GetRequestStream()
             If charset Is Nothing Then
                 charset = Encoding.GetEncoding("utf-8")
@@ -43,8 +48,6 @@ Public Class HttpHelper
                 ' Any non-Nothing contentEncoding makes the body gzip-compressed; the header
                 ' simply carries the given value.
                 If Not (contentEncoding Is Nothing) Then
-                    request.Headers.Add(HttpRequestHeader.ContentEncoding, contentEncoding)
-                    request.Headers.Add(HttpRequestHeader.AcceptEncoding, "gzip, deflate")
                     Dim data() As Byte = charset.GetBytes(body)
                     Dim stream As New System.IO.Compression.GZipStream(requestStream, System.IO.Compression.CompressionMode.Compress)
                     stream.Write(data, 0, data.Length)
@@ -113,12 +116,13 @@ Public Class HttpHelper
         End If
 
         Dim stream As System.IO.Stream = CreateHttpResponse(url, method, Nothing, body, charset, cookieContainer, contentType, userAgent, Nothing, 600000).GetResponseStream()
-        Dim fs As New FileStream(path, FileMode.Create)
+        Dim fs As FileStream = Nothing
         Dim bufflenth As Integer = 1024
         ' A VB array bound is the upper index, so buff holds 1025 bytes.
         Dim buff(bufflenth) As Byte
         Dim readnum As Integer = 0
         Try
+            fs = New FileStream(path, FileMode.Create)
             While True
                 readnum = stream.Read(buff, 0, buff.Length)
                 ' Read returns 0 only at end of stream.
@@ -129,7 +133,7 @@ Public Class HttpHelper
                 fs.Flush()
             End While
         Finally
-            fs.Close()
+            If fs IsNot Nothing Then fs.Close()
             stream.Close()
         End Try
     End Function

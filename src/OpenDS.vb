@@ -24,7 +24,7 @@ Public Class OpenDS
    End Function
    Public Shared Function Login(ByVal domain As String, ByVal username As String, ByVal password As String) As JObject
        ' The credentials go in a form-encoded body rather than in the query parameters.
-       Dim body As String = String.Format("domain={0}&username={1}&password={2}", domain, username, password)
+       Dim body As String = String.Format("domain={0}&username={1}&password={2}", Uri.EscapeDataString(domain), Uri.EscapeDataString(username), Uri.EscapeDataString(password))
        Return OpenDSRequest("/opends_token/login", "POST", Nothing, body, "application/x-www-form-urlencoded")
    End Function
    Public Shared Function DsCreate(ByVal token As String, ByVal dsName As String) As JObject
