@@ -5,7 +5,7 @@ Partial Public Class MainRibbon
 
     Private Sub MainRibbon_Load(sender As Object, e As RibbonUIEventArgs) Handles MyBase.Load
         ' The settings group is hidden in the designer and shown only here.
-        If PluginModule.DomainType = 3 Then
+        If PluginModule.DomainType = AppType.Private Then
             Group4.Visible = True
         End If
     End Sub
