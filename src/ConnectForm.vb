@@ -26,7 +26,7 @@ Public Class ConnectForm
         End If
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles LoginButton.Click
+    Private Sub LoginButton_Click(sender As Object, e As EventArgs) Handles LoginButton.Click
         Login()
     End Sub
 
@@ -130,11 +130,11 @@ Public Class ConnectForm
                 Me.VerifyPictureBox.Visible = True
                 Me.VerifyTextBox.Visible = True
                 Me.VerifyLabel.Visible = True
-                Me.Panel1.Size() = New Size(Me.Panel1.Size.Width, Me.Panel1.Size.Height + 36)
-                Me.Size() = New Size(Me.Size().Width(), Me.Size().Height + 36)
-                Me.RememberCheckBox.Location = New Size(Me.RememberCheckBox.Location.X(), Me.RememberCheckBox.Location.Y + 20)
-                Me.LoginButton.Location = New Point(Me.LoginButton.Location.X(), Me.LoginButton.Location.Y + 20)
-                Me.CannelButton.Location = New Point(Me.CannelButton.Location.X(), Me.CannelButton.Location.Y + 20)
+                Me.Panel1.Size = New Size(Me.Panel1.Size.Width, Me.Panel1.Size.Height + 36)
+                Me.Size = New Size(Me.Size.Width, Me.Size.Height + 36)
+                Me.RememberCheckBox.Location = New Point(Me.RememberCheckBox.Location.X, Me.RememberCheckBox.Location.Y + 20)
+                Me.LoginButton.Location = New Point(Me.LoginButton.Location.X, Me.LoginButton.Location.Y + 20)
+                Me.CannelButton.Location = New Point(Me.CannelButton.Location.X, Me.CannelButton.Location.Y + 20)
             End If
             s.Close()
         Catch ex As Exception
@@ -149,15 +149,15 @@ Public Class ConnectForm
             Me.VerifyLabel.Visible = False
             Me.VerifyPictureBox.Image = Nothing
             Me.sessionId = 0
-            Me.Panel1.Size() = New Size(Me.Panel1.Size.Width, Me.Panel1.Size.Height - 36)
-            Me.Size() = New Size(Me.Size().Width(), Me.Size().Height - 36)
-            Me.RememberCheckBox.Location = New Size(Me.RememberCheckBox.Location.X(), Me.RememberCheckBox.Location.Y - 20)
-            Me.LoginButton.Location = New Point(Me.LoginButton.Location.X(), Me.LoginButton.Location.Y - 20)
-            Me.CannelButton.Location = New Point(Me.CannelButton.Location.X(), Me.CannelButton.Location.Y - 20)
+            Me.Panel1.Size = New Size(Me.Panel1.Size.Width, Me.Panel1.Size.Height - 36)
+            Me.Size = New Size(Me.Size.Width, Me.Size.Height - 36)
+            Me.RememberCheckBox.Location = New Point(Me.RememberCheckBox.Location.X, Me.RememberCheckBox.Location.Y - 20)
+            Me.LoginButton.Location = New Point(Me.LoginButton.Location.X, Me.LoginButton.Location.Y - 20)
+            Me.CannelButton.Location = New Point(Me.CannelButton.Location.X, Me.CannelButton.Location.Y - 20)
         End If
     End Sub
 
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles CannelButton.Click
+    Private Sub CannelButton_Click(sender As Object, e As EventArgs) Handles CannelButton.Click
         Me.Close()
     End Sub
 
