@@ -23,7 +23,6 @@ Public Class RENVERELHelper
     ''' "a=x%20y&amp;b=1".
     ''' </summary>
     Public Function RENVERELRequest(ByVal api As String, Optional method As String = "GET", Optional parameters As IDictionary(Of String, String) = Nothing, Optional body As IDictionary(Of String, String) = Nothing) As JObject
-        Dim refer As String = Nothing
         Dim contentType As String = Nothing
         Dim postData As String = Nothing
         If Not contentType Then
@@ -41,7 +40,7 @@ Public Class RENVERELHelper
 
             Next
         End If
-        Return JsonConvert.DeserializeObject(HttpHelper.HttpRequest(apiUri + api, method, parameters, postData, Nothing, cookieContainer, contentType, AppUserAgent, refer, 600000))
+        Return JsonConvert.DeserializeObject(HttpHelper.HttpRequest(apiUri + api, method, parameters, postData, Nothing, cookieContainer, contentType, AppUserAgent, Nothing, 600000))
     End Function
 
     ''' <summary>
@@ -61,7 +60,7 @@ Public Class RENVERELHelper
         ' session_id and verify_code_pic are sent only when a session id is given, so that the
         ' code from RegisterPic can be matched to the same id.
         If sessionId <> "" Then
-            dic("session_id") = sessionId.ToString
+            dic("session_id") = sessionId
             dic("verify_code_pic") = verifyCodePic
         End If
 
@@ -436,9 +435,9 @@ Public Class RENVERELHelper
         End If
 
         'excel 任务结果预处理
-        Dim preview As New Dictionary(Of String, Object)
-        Dim schema As New Dictionary(Of String, Object)
         Dim fields As New Dictionary(Of String, Object)
+        Dim schema As New Dictionary(Of String, Object)
+        Dim subFields As New Dictionary(Of String, Object)
 
         ' Overwrites sheetJson with this sheet's entry from the parse task's "info". From here on,
         ' column names come from the parse result, not the preview.
@@ -486,12 +485,12 @@ Public Class RENVERELHelper
         '主字段fields和副字段subfields
         '其中fields需排除掉主键以及刷新字段
         For Each obj In json("result")("fields")
-            ' Table fields that have a "flag" go into fields. Unflagged fields go into preview,
+            ' Table fields that have a "flag" go into subFields. Unflagged fields go into fields,
             ' and only those take part in the add, delete and mapping steps.
             If obj("flag") IsNot Nothing Then
-                fields(obj("title").ToString()) = obj
+                subFields(obj("title").ToString()) = obj
             Else
-                preview(obj("title").ToString()) = obj
+                fields(obj("title").ToString()) = obj
             End If
         Next
 
@@ -503,7 +502,7 @@ Public Class RENVERELHelper
         ' Sorts the titles into three lists. Titles on the unflagged table side but not in the
         ' sheet are deleted, sheet titles not there are added, and titles found on both sides map
         ' to themselves. Table {a,b} and sheet {b,c} give del [a], add [c] and mapping {b:b}.
-        For Each kvp As KeyValuePair(Of String, Object) In preview
+        For Each kvp As KeyValuePair(Of String, Object) In fields
             If Not schema.ContainsKey(kvp.Key) Then
                 delFieldTitles.Add(kvp.Key)
             End If
@@ -530,10 +529,10 @@ Public Class RENVERELHelper
         ' A sheet column whose title matches a flagged table field is collected here. Any such
         ' match stops the replace with status 7 before the replace API is called.
         For Each kvp As KeyValuePair(Of String, Object) In schema
-            If fields.ContainsKey(kvp.Key) Then
+            If subFields.ContainsKey(kvp.Key) Then
                 reservedFieldTitles.Add(kvp.Key)
             End If
-            If Not preview.ContainsKey(kvp.Key) Then
+            If Not fields.ContainsKey(kvp.Key) Then
                 addFieldTitles.Add(kvp.Key)
             Else
                 '构建fname_title_mapping
