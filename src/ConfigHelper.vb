@@ -39,7 +39,6 @@ Public Class ConfigHelper
 
 	Public Shared Function DESEncrypt(SourceStr As String, myKey As String) As String
 		Dim des As DESCryptoServiceProvider = New DESCryptoServiceProvider()
-		Dim inputbyteArr As Byte() = System.Text.Encoding.[Default].GetBytes(SourceStr)
 		des.Key = System.Text.Encoding.UTF8.GetBytes(myKey)
 		des.IV = System.Text.Encoding.UTF8.GetBytes(DESIV)
 		Dim ms As MemoryStream = New MemoryStream()
