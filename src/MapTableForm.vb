@@ -90,22 +90,22 @@ Public Class MapTableForm
         End If
     End Sub
 
-    Private Sub AutoSizeColumn(ByVal dgViewFiles As DataGridView)
+    Private Sub AutoSizeColumn(ByVal grid As DataGridView)
         Dim colwidth As Integer = 0
-        For i As Integer = 0 To dgViewFiles.Columns.Count - 1
-            dgViewFiles.AutoResizeColumn(i, DataGridViewAutoSizeColumnMode.AllCells)
-            colwidth = colwidth + dgViewFiles.Columns(i).Width
+        For i As Integer = 0 To grid.Columns.Count - 1
+            grid.AutoResizeColumn(i, DataGridViewAutoSizeColumnMode.AllCells)
+            colwidth = colwidth + grid.Columns(i).Width
         Next
         ' Wide content keeps its natural widths and scrolls; narrow content is stretched to fill
         ' the grid.
-        If colwidth > dgViewFiles.Size.Width Then
-            dgViewFiles.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells
+        If colwidth > grid.Size.Width Then
+            grid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells
         Else
-            dgViewFiles.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
+            grid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill
         End If
         ' With at least two columns, the first two stay in view while scrolling sideways.
-        If dgViewFiles.Columns.Count > 1 Then
-            dgViewFiles.Columns(1).Frozen = True
+        If grid.Columns.Count > 1 Then
+            grid.Columns(1).Frozen = True
         End If
     End Sub
 
