@@ -169,22 +169,22 @@ Public Class HttpHelper
             Dim body As StringBuilder = New StringBuilder(String.Format("Content-Disposition:form-data;name=""key""" + vbCrLf + vbCrLf))
             Dim data() As Byte = System.Text.Encoding.UTF8.GetBytes(body.ToString())
             stream.Write(data, 0, data.Length)
-            Dim datafilename() As Byte = System.Text.Encoding.UTF8.GetBytes(filename)
-            stream.Write(datafilename, 0, datafilename.Length)
+            Dim partData() As Byte = System.Text.Encoding.UTF8.GetBytes(filename)
+            stream.Write(partData, 0, partData.Length)
 
             stream.Write(beginboundary, 0, beginboundary.Length)
             body = New StringBuilder(String.Format("Content-Disposition:form-data;name=""Content-Type""" + vbCrLf + vbCrLf))
             data = System.Text.Encoding.UTF8.GetBytes(body.ToString())
             stream.Write(data, 0, data.Length)
-            datafilename = System.Text.Encoding.UTF8.GetBytes("application/vnd.openxmlformats-officedocument.spreadsheetml.sheet")
-            stream.Write(datafilename, 0, datafilename.Length)
+            partData = System.Text.Encoding.UTF8.GetBytes("application/vnd.openxmlformats-officedocument.spreadsheetml.sheet")
+            stream.Write(partData, 0, partData.Length)
 
             stream.Write(beginboundary, 0, beginboundary.Length)
             body = New StringBuilder(String.Format("Content-Disposition:form-data;name=""filename""" + vbCrLf + vbCrLf))
             data = System.Text.Encoding.UTF8.GetBytes(body.ToString())
             stream.Write(data, 0, data.Length)
-            datafilename = System.Text.Encoding.UTF8.GetBytes(filename)
-            stream.Write(datafilename, 0, datafilename.Length)
+            partData = System.Text.Encoding.UTF8.GetBytes(filename)
+            stream.Write(partData, 0, partData.Length)
 
             stream.Write(beginboundary, 0, beginboundary.Length)
             body = New StringBuilder(String.Format("Content-Disposition:form-data;name=""file"";filename=""{0}""" + vbCrLf + "Content-Type:application/vnd.openxmlformats-officedocument.spreadsheetml.sheet" + vbCrLf + vbCrLf, filename))
@@ -195,12 +195,12 @@ Public Class HttpHelper
             Try
                 ' Sizes the buffer to the file length. An empty file gives an empty array and
                 ' uploads no bytes.
-                ReDim datafilename(fs.Length - 1)
-                fs.Read(datafilename, 0, datafilename.Length)
+                ReDim partData(fs.Length - 1)
+                fs.Read(partData, 0, partData.Length)
             Finally
                 fs.Close()
             End Try
-            stream.Write(datafilename, 0, datafilename.Length)
+            stream.Write(partData, 0, partData.Length)
 
             ' The closing boundary ends with "--" to mark the end of the multipart body.
             stream.Write(endboundary, 0, endboundary.Length)
